@@ -247,7 +247,7 @@ Partial Public Class Form1
         Bmin.Location = New System.Drawing.Point(128, 160)
         Bmin.Size = New System.Drawing.Size(48, 32)
         Bmin.Text = "-"
-        Bperiod.Font = New System.Drawing.Font("Microsoft Sans Serif", 16.0!, System.Drawing.FontStyle.Bold)
+        Bperiod.Font = New System.Drawing.Font("Microsoft Sans Serif", 15.0!, System.Drawing.FontStyle.Bold)
         Bperiod.Location = New System.Drawing.Point(32, 160)
         Bperiod.Size = New System.Drawing.Size(32, 32)
         Bperiod.Text = "."
@@ -292,7 +292,7 @@ Partial Public Class Form1
         B1.Text = "1"
         lblFncNum.Font = New System.Drawing.Font("Microsoft Sans Serif", 10.0!, System.Drawing.FontStyle.Regular)
         lblFncNum.Location = New System.Drawing.Point(203, 40)
-        lblFncNum.Size = New System.Drawing.Size(48, 16)
+        lblFncNum.Size = New System.Drawing.Size(48, 17)
         lblFncNum.Text = "Fnc: 1"
         Bkeys.Location = New System.Drawing.Point(200, 240)
         Bkeys.Size = New System.Drawing.Size(40, 24)
@@ -369,10 +369,12 @@ Partial Public Class Form1
         lblX.Size = New System.Drawing.Size(176, 15)
         lblF.Font = New System.Drawing.Font("Microsoft Sans Serif", 9.0!, System.Drawing.FontStyle.Regular)
         lblF.Location = New System.Drawing.Point(0, 26)
-        lblF.Size = New System.Drawing.Size(168, 14)
+        lblF.Size = New System.Drawing.Size(168, 15)
+        btnNextFnc.Font = New System.Drawing.Font("Microsoft Sans Serif", 8.0!, System.Drawing.FontStyle.Regular)
         btnNextFnc.Location = New System.Drawing.Point(200, 0)
         btnNextFnc.Size = New System.Drawing.Size(40, 20)
         btnNextFnc.Text = "Next"
+        btnPREVfnc.Font = New System.Drawing.Font("Microsoft Sans Serif", 8.0!, System.Drawing.FontStyle.Regular)
         btnPREVfnc.Location = New System.Drawing.Point(200, 20)
         btnPREVfnc.Size = New System.Drawing.Size(40, 20)
         btnPREVfnc.Text = "Prev"

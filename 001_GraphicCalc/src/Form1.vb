@@ -1,7 +1,7 @@
 Imports System.Drawing.Graphics
 Imports System.Drawing.Bitmap
 
-Public Class Form1
+Partial Public Class Form1
 
 	Dim Fmla(5) As FMLAtype ' Formulas ----- Fmla(1).text(Formula String).color
 	Dim Num(40) As NUMtype ' Array of Numbers ----- Num(1).pri(priority).owned(if have parent print the parent)

@@ -37,7 +37,7 @@ public class AppSettingsReader    {
         //we need the path to the application configuration file,
         //which is in this application folder
         string fileName = 
-                Path.GetDirectoryName(Assembly.GetExecutingAssembly().GetName().CodeBase) + @"\";
+                Path.GetDirectoryName(Assembly.GetExecutingAssembly().Location) + @"\";
         
         //Return path only.
         return fileName;

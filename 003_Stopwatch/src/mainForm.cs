@@ -472,6 +472,7 @@ namespace Stopwatch
 			this.Name = "mainForm";
 			this.Text = "Stopwatch ";
 			this.GotFocus += new System.EventHandler(this.mainForm_GotFocus);
+			this.Activated += new System.EventHandler(this.mainForm_GotFocus);
 			this.paneSettings.ResumeLayout(false);
 			this.paneLED.ResumeLayout(false);
 			this.ResumeLayout(false);
@@ -479,6 +480,11 @@ namespace Stopwatch
 		}
 		#endregion // Windows Form Designer generated code
 		
+		static void Main()
+		{
+			Application.Run(new mainForm());
+		}
+
 		private bool isReset = true;
 		public mainForm()
 		{
