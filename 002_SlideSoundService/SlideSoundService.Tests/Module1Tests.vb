@@ -116,4 +116,27 @@ Public Class Module1Tests
         SetValue("Running", False)
         Assert.True(main.Join(5000))
     End Sub
+
+    <Fact>
+    Public Sub AFailedLaunchShowsAMessageAndTheLoopGoesOn()
+        SetValue("SlideOutApp", "/nonexistent/app")
+        SetValue("SlideInApp", "")
+        SetValue("RunApps", "True")
+        Dim main = StartMain()
+
+        SetHeight(240)
+        Dim box As Form = Nothing
+        Assert.True(WaitFor(Function()
+                                box = Application.OpenForms.Cast(Of Form)().FirstOrDefault(Function(f) f.GetType().Name = "MessageBoxForm")
+                                Return box IsNot Nothing
+                            End Function))
+        Assert.Equal("SlideSound couldn't run your application.", box.GetType().GetField("msgbox_text", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(box))
+        box.Invoke(New Action(AddressOf box.Close))
+        Assert.True(WaitFor(Function() Module1.old_height = 240))
+        SetHeight(320)
+        Assert.True(WaitFor(Function() Played().Length = 2))
+
+        SetValue("Running", False)
+        Assert.True(main.Join(5000))
+    End Sub
 End Class
