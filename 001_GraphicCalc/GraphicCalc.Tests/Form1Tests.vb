@@ -40,6 +40,13 @@ Public Class Form1Tests
         Return MessageOf(calc.Bcalc)
     End Function
 
+    ' Each row is a formula and the message that Calculate shows for it.
+    Private Sub AssertCalculates(ByVal cases(,) As String)
+        For i = 0 To cases.GetLength(0) - 1
+            Assert.Equal(cases(i, 0) & " = " & cases(i, 1), cases(i, 0) & " = " & Calculate(cases(i, 0)))
+        Next
+    End Sub
+
     Private Sub Press(ByVal ParamArray keys() As Button)
         For Each key In keys
             key.PerformClick()
@@ -81,9 +88,7 @@ Public Class Form1Tests
             {"8-2-1", "5"}, {"8/2/2", "2"}, {"2^3^2", "64"}, {"2+3*4^2", "50"}, {"0.1+0.2", "0.3"},
             {"(2+3)*4", "20"}, {"2*(3+(4-1))", "12"}, {"-2+5", "3"}, {"2*-3", "-6"}, {"-(2+3)*2", "-10"},
             {"2+", "Syntax Error"}, {"abc", "Syntax Error"}}
-        For i = 0 To cases.GetLength(0) - 1
-            Assert.Equal(cases(i, 0) & " = " & cases(i, 1), cases(i, 0) & " = " & Calculate(cases(i, 0)))
-        Next
+        AssertCalculates(cases)
     End Sub
 
     <Fact>
@@ -91,9 +96,7 @@ Public Class Form1Tests
         Dim degrees = New String(,) {
             {"sin(30)", "0.5"}, {"cos(60)", "0.5"}, {"tan(45)", "1"}, {"asin(0.5)", "30"}, {"acos(0.5)", "60"},
             {"atan(1)", "45"}, {"log(1000)", "3"}, {"ln(e)", "1"}, {"abs(2-5)", "3"}, {"2*sin(30)+1", "2"}, {"pi", "3.1415926536"}}
-        For i = 0 To degrees.GetLength(0) - 1
-            Assert.Equal(degrees(i, 0) & " = " & degrees(i, 1), degrees(i, 0) & " = " & Calculate(degrees(i, 0)))
-        Next
+        AssertCalculates(degrees)
         calc.mnuDEGREE.PerformClick()
         Assert.Equal("Rad", calc.mnuDEGREE.Text)
         Assert.Equal("1", Calculate("sin(pi/2)"))

@@ -29,6 +29,7 @@ Public Class Module1Tests
         End Using
         File.Delete(log)
         File.Delete(mark)
+        File.Delete(mark & ".sh")
     End Sub
 
     Private Shared Sub SetHeight(ByVal height As Integer)
@@ -77,7 +78,6 @@ Public Class Module1Tests
 
         SetValue("Running", False)
         Assert.True(main.Join(5000))
-        File.Delete(script)
     End Sub
 
     <Fact>
