@@ -72,15 +72,18 @@ namespace Stopwatch.Tests
 			return string.Format("{0:00}:{1:00}:{2:00}.{3}", Get<int>("iHour"), Get<int>("iMinutes"), Get<int>("iSeconds"), Get<Label>("lblMillisec").Text);
 		}
 
-		// Shows the display as it is after this many milliseconds of running.
-		string After(double milliseconds)
+		// Shows the display as it is after this many milliseconds of running, and checks that the
+		// milliseconds lie within the few that pass before the tick reads the clock.
+		string After(double milliseconds, int shownMilliseconds, int sign)
 		{
 			Set("isReset", false);
 			Set("CheckPoint", Environment.TickCount);
 			Set("CheckPoint2", DateTime.Now.Ticks);
 			Set("tempInter", milliseconds);
 			Call("stopwatchTimer_Tick");
-			return Display();
+			int off = sign * (int.Parse(Get<Label>("lblMillisec").Text) - shownMilliseconds);
+			Assert.InRange(off, 0, 99);
+			return Display().Substring(0, 9);
 		}
 
 		string Setting(string element)
@@ -147,10 +150,10 @@ namespace Stopwatch.Tests
 		public void DisplayAddsPresetAndElapsedFieldByFieldAndCountsDownTheRest()
 		{
 			Preset(0, 0, 59);
-			Assert.Equal("00:01:60.500", After(61500));
+			Assert.Equal("00:01:60.", After(61500, 500, 1));
 			Preset(1, 0, 0);
 			Get<CheckBox>("cbCountDown").Checked = true;
-			Assert.Equal("00:59:58.500", After(1500));
+			Assert.Equal("00:59:58.", After(1500, 500, -1));
 		}
 
 		[Fact]
