@@ -238,6 +238,11 @@ Public Class Form1Tests
         Assert.Equal("1+sin", calc.txt.Text)
         Press(calc.Bbs)
         Assert.Equal("1+si", calc.txt.Text)
+        calc.txt.Text = "2+3+2+3"
+        calc.txt.Select(5, 2)
+        Press(calc.Bbs)
+        Assert.Equal("2+3+2", calc.txt.Text)
+        Assert.Equal(5, calc.txt.SelectionStart)
         Press(calc.Bclear)
         Assert.Equal("", calc.txt.Text)
     End Sub

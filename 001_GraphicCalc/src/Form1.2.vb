@@ -88,7 +88,7 @@ Partial Public Class Form1
 				txt.SelectionStart = n - 1
 			Else
 				Dim n As Short = txt.SelectionStart
-				txt.Text = txt.Text.Replace(txt.SelectedText, "")
+				txt.Text = txt.Text.Remove(n, txt.SelectionLength)
 				If n > 0 Then txt.SelectionStart = n Else txt.SelectionStart = 0
 			End If
 		Catch
