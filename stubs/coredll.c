@@ -9,8 +9,8 @@
 #include <stdlib.h>
 #include <time.h>
 
-/* Sleeps that many milliseconds. SlideSoundService passes a Visual Basic Long: 64 bits. */
-void Sleep(int64_t milliseconds)
+/* Sleeps that many milliseconds, a 32-bit DWORD as on the phone. */
+void Sleep(uint32_t milliseconds)
 {
 	struct timespec ts;
 	ts.tv_sec = milliseconds / 1000;

@@ -147,6 +147,10 @@ Public Class Form1Tests
         Mouse("OnMouseUp", 70, 70)
         Assert.Equal("-5 5 -5 5", Window())
         Mouse("OnMouseDown", 50, 50)
+        Mouse("OnMouseMove", 50, 150)
+        Mouse("OnMouseUp", 50, 150)
+        Assert.Equal("-5 5 -5 5", Window())
+        Mouse("OnMouseDown", 50, 50)
         Mouse("OnMouseMove", 150, 150)
         Mouse("OnMouseUp", 150, 150)
         Assert.Equal("-2.5 2.5 -1.7 2.77", Window())
@@ -164,6 +168,9 @@ Public Class Form1Tests
         calc.MenuItem2.PerformClick()
         Assert.Equal(auto(1).ToString(), calc.txtMaxX.Text)
         calc.txtMinX.Text = "x"
+        calc.bCLOSEZOOMPANEL.PerformClick()
+        Assert.True(calc.Panel2.Visible)
+        calc.txtMinX.Text = auto(1).ToString()
         calc.bCLOSEZOOMPANEL.PerformClick()
         Assert.True(calc.Panel2.Visible)
         calc.txtMinX.Text = "3"

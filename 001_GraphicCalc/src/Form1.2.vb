@@ -119,7 +119,7 @@ Partial Public Class Form1
 			Next
 			' A number is shown only when slot 1 has no X and the other slots are empty; otherwise
 			' everything is plotted.
-			If Fmla(0).text.replace("X", "") = Fmla(0).text And Not OK Then
+			If Fmla(0).text.replace("X", "").replace("x", "") = Fmla(0).text And Not OK Then
 				cvrtStringToFormula(0)
 				' Rounding to 10 places hides binary noise: 0.1+0.2 would show
 				' 0.30000000000000004.
@@ -137,17 +137,18 @@ Partial Public Class Form1
 		Dim blnFS As Boolean
 		Dim pLine As New Pen(Color.Black)
 		Dim ptmp2 As New Pen(Color.Red)
+		Dim bBack As New SolidBrush(Me.BackColor)
 		AZxmin = 0
-		AZxmax = 0
+		AZxmax = -1000000000
 		AZymin = 1000000000
-		AZymax = 0
+		AZymax = -1000000000
 		Panel1.Visible = False
 		Bkeys.Visible = True
 		pnlZOOM.Visible = True
 		blnGraph = True
 		txt.Left = 88
 		txt.Width = 112
-		g.FillRectangle(New SolidBrush(Me.BackColor), 0, 0, pDraw.Width, pDraw.Height)
+		g.FillRectangle(bBack, 0, 0, pDraw.Width, pDraw.Height)
 		g.DrawLine(pLine, 0, CInt(y0), pDraw.Width, CInt(y0))
 		g.DrawLine(pLine, CInt(x0), 0, CInt(x0), pDraw.Height)
 		' One pixel column in x units: -5..5 over 200 pixels gives 0.05.
@@ -184,7 +185,7 @@ Partial Public Class Form1
 									' point only when that point was inside the y window.
 									If blnNigzeret And n = fncI Then
 										d = (c2 - m) / ix
-										If x2 = tmp + 2 * ix Then
+										If x = tmp + ix Then
 											g.DrawLine(ptmp2, CSng(x0 + x2 * zoomx), CSng(y0 - d * zoomy), CSng(x0 + x * zoomx), CSng(y0 - c1 * zoomy))
 										Else
 											g.DrawLine(ptmp2, CSng(x0 + x2 * zoomx), CSng(y0 - d * zoomy), CSng(x0 + x2 * zoomx), CSng(y0 - d * zoomy))
@@ -196,7 +197,7 @@ Partial Public Class Form1
 									g.DrawLine(pLine, CSng(x0 + x2 * zoomx), CSng(y0 - c2 * zoomy), CSng(x0 + x2 * zoomx), CSng(y0 - c2 * zoomy))
 								End If
 								' Extents for auto zoom. AZxmin 0 counts as unset; AZymin starts
-								' at 1e9 so the first value replaces it.
+								' at 1e9 and the maxima at -1e9 so the first value replaces them.
 								If AZxmin = 0 Or x2 < AZxmin Then AZxmin = x2
 								If x2 > AZxmax Then AZxmax = x2
 								If c2 > AZymax Then AZymax = c2
@@ -223,6 +224,9 @@ Partial Public Class Form1
 			cvrtStringToFormula(fncI)
 		Catch ex As Exception
 		End Try
+		pLine.Dispose()
+		ptmp2.Dispose()
+		bBack.Dispose()
 	End Sub
 	''' <summary>
 	''' Parses Fmla(n) into Num, Opr and a priority per operand. Text that CDbl cannot read throws,
@@ -563,9 +567,9 @@ Partial Public Class Form1
                 Rect.Width = Math.Max(e.X, px) - Rect.X
                 Rect.Height = Math.Max(e.Y, py) - Rect.Y
 
-                ' 1500 is the squared drag length, about 39 pixels. A shorter box is red, and
-                ' releasing it does not zoom.
-                If (e.X - px) ^ 2 + (e.Y - py) ^ 2 < 1500 Then
+                ' 1500 is the squared drag length, about 39 pixels. A shorter or flat box is red,
+                ' and releasing it does not zoom.
+                If (e.X - px) ^ 2 + (e.Y - py) ^ 2 < 1500 Or e.X = px Or e.Y = py Then
                     Ptmp.Color = Color.Red
                 Else
                     Ptmp.Color = Color.Yellow
@@ -602,7 +606,7 @@ Partial Public Class Form1
     Private Sub pDraw_MouseUp(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles pDraw.MouseUp
         Dim myRectangle As Rectangle
         Try
-            If (e.X - px) ^ 2 + (e.Y - py) ^ 2 <= 1500 Then
+            If (e.X - px) ^ 2 + (e.Y - py) ^ 2 <= 1500 Or e.X = px Or e.Y = py Then
                 calcDrawBox(myRectangle, lastX1, lastY1, lastX1, lastY2)
                 pDraw.Invalidate(myRectangle)
                 calcDrawBox(myRectangle, lastX1, lastY1, lastX2, lastY1)
@@ -674,8 +678,9 @@ Partial Public Class Form1
     Private Sub bCLOSEZOOMPANEL_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles bCLOSEZOOMPANEL.Click
         Try
             calcOldZoom()
-            ' Max and Min accept the bounds typed into either box. A non-number throws, and the
-            ' panel stays open.
+            ' Max and Min accept the bounds typed into either box. A non-number throws and equal
+            ' bounds leave at once, so the panel stays open.
+            If CSng(txtMaxX.Text) = CSng(txtMinX.Text) Or CSng(txtMaxY.Text) = CSng(txtMinY.Text) Then Exit Sub
             xmax = Math.Max(CSng(txtMaxX.Text), CSng(txtMinX.Text))
             xmin = Math.Min(CSng(txtMaxX.Text), CSng(txtMinX.Text))
             ymax = Math.Max(CSng(txtMaxY.Text), CSng(txtMinY.Text))

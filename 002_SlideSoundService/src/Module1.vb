@@ -5,7 +5,7 @@ Imports System.Runtime.InteropServices
 
 Module Module1
     Public running As Boolean
-    Private Declare Sub sapiSleep Lib "coredll" Alias "Sleep" (ByVal dwMilliseconds As Long)
+    Private Declare Sub sapiSleep Lib "coredll" Alias "Sleep" (ByVal dwMilliseconds As Integer)
     'Registry Paths for hardcoded setting values
     Public regKey As String = "HKEY_LOCAL_MACHINE\Software\SlideSound\"
     Public slideInSound As String = Registry.GetValue(regKey, "SlideIn", "\Windows\Alarm4.wav")

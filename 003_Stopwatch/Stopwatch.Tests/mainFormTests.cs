@@ -125,8 +125,13 @@ namespace Stopwatch.Tests
 		}
 
 		[Fact]
-		public void CountDownStopsItselfAtZeroAndTheAlarmPlaysFiveTimes()
+		public void CountDownStopsItselfAtZeroAndTheAlarmPlaysAsSet()
 		{
+			AlarmDialog(delegate(settingsForm dialog) {
+				dialog.alarmCount = 3;
+				dialog.alarmInterval = 2000;
+				dialog.DialogResult = DialogResult.OK;
+			});
 			Preset(0, 0, 1);
 			Get<CheckBox>("cbCountDown").Checked = true;
 			Click("btnStartStop");
@@ -140,17 +145,18 @@ namespace Stopwatch.Tests
 			Assert.Equal("Start", Get<Button>("btnStartStop").Text);
 			Assert.False(Get<System.Windows.Forms.Timer>("stopwatchTimer").Enabled);
 			Assert.True(Get<System.Windows.Forms.Timer>("alarmTimer").Enabled);
-			for (int i = 0; i < 6; i++)
+			Assert.Equal(2000, Get<System.Windows.Forms.Timer>("alarmTimer").Interval);
+			for (int i = 0; i < 4; i++)
 				Call("alarmTimer_Tick");
 			Assert.False(Get<System.Windows.Forms.Timer>("alarmTimer").Enabled);
-			Assert.Equal(Enumerable.Repeat(@"PlaySound \Windows\Alarm1.wav 0x20001", 5), File.ReadAllLines(log));
+			Assert.Equal(Enumerable.Repeat(@"PlaySound \Windows\Alarm1.wav 0x20001", 3), File.ReadAllLines(log));
 		}
 
 		[Fact]
-		public void DisplayAddsPresetAndElapsedFieldByFieldAndCountsDownTheRest()
+		public void DisplayAddsPresetAndElapsedWithCarryAndCountsDownTheRest()
 		{
 			Preset(0, 0, 59);
-			Assert.Equal("00:01:60.", After(61500, 500, 1));
+			Assert.Equal("00:02:00.", After(61500, 500, 1));
 			Preset(1, 0, 0);
 			Get<CheckBox>("cbCountDown").Checked = true;
 			Assert.Equal("00:59:58.", After(1500, 500, -1));

@@ -55,6 +55,7 @@ namespace Stopwatch
 		private string imgPath;
 		private int	CheckPoint;
 		private long CheckPoint2;
+		private int TickPoint2;
 		private double tempInter;
 		private string tempStr;
      	private int iHour, iMinutes, iSeconds;
@@ -520,7 +521,8 @@ namespace Stopwatch
 		/// <summary>
 		/// Redraws only the digit pairs whose value changed since the last call, using the cached
 		/// iHour, iMinutes and iSeconds. A single-digit value is padded with a leading "0.bmp", so
-		/// 7 loads 0.bmp then 7.bmp. Each digit image is the resource imgPath + character + ".bmp".
+		/// 7 loads 0.bmp then 7.bmp. Each digit image is the resource imgPath + character + ".bmp";
+		/// the images it replaces are disposed.
 		/// </summary>
 		private void SetLEDDisplay(int h, int m, int s)
 		{
@@ -529,6 +531,7 @@ namespace Stopwatch
 			char[] cs2 = s.ToString().ToCharArray(); 
 
 			if ( h != iHour ) {
+				if (pbxLED1.Image != null) { pbxLED1.Image.Dispose(); pbxLED2.Image.Dispose(); }
 				if (ch1.Length > 1) {
 					pbxLED1.Image = new Bitmap(System.Reflection.Assembly.GetExecutingAssembly().GetManifestResourceStream(imgPath + ch1[0] + ".bmp"));
 					pbxLED2.Image = new Bitmap(System.Reflection.Assembly.GetExecutingAssembly().GetManifestResourceStream(imgPath + ch1[1] + ".bmp"));					
@@ -540,6 +543,7 @@ namespace Stopwatch
 			}
 
 			if ( m != iMinutes ) {
+				if (pbxLED3.Image != null) { pbxLED3.Image.Dispose(); pbxLED4.Image.Dispose(); }
 				if (cm2.Length > 1) {
 					pbxLED3.Image = new Bitmap(System.Reflection.Assembly.GetExecutingAssembly().GetManifestResourceStream(imgPath + cm2[0] + ".bmp"));
 					pbxLED4.Image = new Bitmap(System.Reflection.Assembly.GetExecutingAssembly().GetManifestResourceStream(imgPath + cm2[1] + ".bmp"));
@@ -551,6 +555,7 @@ namespace Stopwatch
 			}
 
 			if ( s != iSeconds ) {
+				if (pbxLED5.Image != null) { pbxLED5.Image.Dispose(); pbxLED6.Image.Dispose(); }
 				if (cs2.Length > 1) {
 					pbxLED5.Image = new Bitmap(System.Reflection.Assembly.GetExecutingAssembly().GetManifestResourceStream(imgPath + cs2[0] + ".bmp"));
 					pbxLED6.Image = new Bitmap(System.Reflection.Assembly.GetExecutingAssembly().GetManifestResourceStream(imgPath + cs2[1] + ".bmp"));
@@ -576,16 +581,18 @@ namespace Stopwatch
 				int TimeNow = Environment.TickCount;
 
 				// the drift is only counted if the time difference
-				// is more than 1 second.
+				// is more than 1 second: the wall-clock time that
+				// the tick counter missed, as when the device sleeps.
 				
     			DateTime _now = DateTime.Now;
     			long ticksNow = _now.Ticks;
 
 				TimeSpan _spanCurrent = TimeSpan.FromTicks(ticksNow - CheckPoint2);									
 					if (_spanCurrent.TotalSeconds > 1) {
-					tempInter += TimeSpan.FromTicks(ticksNow - CheckPoint2).TotalMilliseconds - 1750;
+					tempInter += TimeSpan.FromTicks(ticksNow - CheckPoint2).TotalMilliseconds - (TimeNow - TickPoint2);
 				}
 				CheckPoint2 = ticksNow;
+				TickPoint2 = TimeNow;
 				
 				// Elapsed run time is the ticks since the last Start plus the total kept from
 				// earlier runs in tempInter.
@@ -612,7 +619,10 @@ namespace Stopwatch
 					tempInter = 0;
 					CheckPoint = 0;
 					// stop, reset and play the sound
-					if (oAppSR.alarmMode.Equals("On")) this.alarmTimer.Enabled = true;
+					if (oAppSR.alarmMode.Equals("On")) {
+						this.alarmTimer.Interval = int.Parse(oAppSR.alarmInterval);
+						this.alarmTimer.Enabled = true;
+					}
 				}
 				else currentTime = alarmTime;
 			}
@@ -634,17 +644,18 @@ namespace Stopwatch
 					-span.Seconds,
 					-span.Milliseconds);
 			} else {
-				// The preset and the elapsed time are added field by field, without carrying from
-				// one field into the next.
-				h = (int)nudHours.Value + span.Hours;
-				m = (int)nudMinutes.Value + span.Minutes;
-				s = (int)nudSeconds.Value + span.Seconds;
+				// The preset is added to the elapsed time, so seconds carry into minutes and
+				// minutes into hours.
+				span += new TimeSpan((int)nudHours.Value, (int)nudMinutes.Value, (int)nudSeconds.Value);
+				h = span.Hours;
+				m = span.Minutes;
+				s = span.Seconds;
 
 				milliSec =  String.Format("{0:000}", span.Milliseconds);
 				tempStr = String.Format("{0:00}:{1:00}:{2:00}.{3:000}",
-					(int)nudHours.Value + span.Hours,
-					(int)nudMinutes.Value + span.Minutes,
-					(int)nudSeconds.Value + span.Seconds,
+					span.Hours,
+					span.Minutes,
+					span.Seconds,
 					span.Milliseconds);
 			}
 
@@ -668,6 +679,7 @@ namespace Stopwatch
 				// This is the reference point for the run. updateStopWatch measures TickCount
 				// against it.
 				CheckPoint = System.Environment.TickCount;
+				TickPoint2 = CheckPoint;
 
 				this.btnReset.Enabled = false;
 				this.cbCountDown.Enabled = false;
@@ -824,9 +836,9 @@ namespace Stopwatch
 		
 		private void alarmTimer_Tick(object sender, System.EventArgs e)
 		{
-			// The alarm plays five times, with ticks at least 1000 ms apart, and then the timer
-			// turns itself off. alarmCount is cleared again on Start.
-			if ( alarmCount < 5)
+			// The alarm plays the saved count of times, with ticks at least the saved interval
+			// apart, and then the timer turns itself off. alarmCount is cleared again on Start.
+			if ( alarmCount < int.Parse(oAppSR.alarmCount))
 				notifyUser();
 			else
 				this.alarmTimer.Enabled = false;

@@ -76,6 +76,7 @@ namespace Stopwatch
 			// 
 			this.nudAlarmInterval.Location = new System.Drawing.Point(124, 102);
 			this.nudAlarmInterval.Maximum = 3600000;
+			this.nudAlarmInterval.Minimum = 1;
 			this.nudAlarmInterval.Size = new System.Drawing.Size(110, 24);
 			// 
 			// btnOK
