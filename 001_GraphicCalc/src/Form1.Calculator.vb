@@ -136,7 +136,7 @@ Partial Public Class Form1
 		Dim n As Short
 		Dim blnFS As Boolean
 		Dim pLine As New Pen(Color.Black)
-		Dim ptmp2 As New Pen(Color.Red)
+		Dim pDerivative As New Pen(Color.Red)
 		Dim bBack As New SolidBrush(Me.BackColor)
 		AZxmin = 0
 		AZxmax = -1000000000
@@ -156,8 +156,8 @@ Partial Public Class Form1
 		For n = 0 To 5
 			blnF = False
 			Dim x As Double = 0, m As Double = 0
-			' This tmp hides the drag flag field of the same name.
-			Dim tmp As Double = 0
+			' xd is the x of the last derivative point inside the y window.
+			Dim xd As Double = 0
 			Dim x2 As Double = 0, c1 As Double = 0, c2 As Double = 0, d As Double = 0
 			Try
 				If Fmla(n).Text <> "" Then
@@ -183,14 +183,14 @@ Partial Public Class Form1
 									' Forward difference over one column, for the selected
 									' function only. The red segment joins the previous derivative
 									' point only when that point was inside the y window.
-									If blnNigzeret And n = fncI Then
+									If blnDerivative And n = fncI Then
 										d = (c2 - m) / ix
-										If x = tmp + ix Then
-											g.DrawLine(ptmp2, CSng(x0 + x2 * zoomx), CSng(y0 - d * zoomy), CSng(x0 + x * zoomx), CSng(y0 - c1 * zoomy))
+										If x = xd + ix Then
+											g.DrawLine(pDerivative, CSng(x0 + x2 * zoomx), CSng(y0 - d * zoomy), CSng(x0 + x * zoomx), CSng(y0 - c1 * zoomy))
 										Else
-											g.DrawLine(ptmp2, CSng(x0 + x2 * zoomx), CSng(y0 - d * zoomy), CSng(x0 + x2 * zoomx), CSng(y0 - d * zoomy))
+											g.DrawLine(pDerivative, CSng(x0 + x2 * zoomx), CSng(y0 - d * zoomy), CSng(x0 + x2 * zoomx), CSng(y0 - d * zoomy))
 										End If
-										If d >= ymin And d <= ymax Then tmp = x
+										If d >= ymin And d <= ymax Then xd = x
 										c1 = d
 									End If
 								Else
@@ -225,7 +225,7 @@ Partial Public Class Form1
 		Catch ex As Exception
 		End Try
 		pLine.Dispose()
-		ptmp2.Dispose()
+		pDerivative.Dispose()
 		bBack.Dispose()
 	End Sub
 	''' <summary>
@@ -509,7 +509,7 @@ Partial Public Class Form1
             e.Graphics.DrawImage(bitmap, 0, 0)
         Else
             e.Graphics.DrawImage(bitmap, 0, 0)
-            e.Graphics.DrawRectangle(Ptmp, Rect)
+            e.Graphics.DrawRectangle(pBox, Rect)
             blnBOX = False
         End If
     End Sub
@@ -527,8 +527,8 @@ Partial Public Class Form1
         End Try
         px = e.X
         py = e.Y
-        tmp = True
-        tmpFst = True
+        blnDrag = True
+        blnFirstMove = True
     End Sub
     Private Sub calcZOOM()
         Try
@@ -544,9 +544,9 @@ Partial Public Class Form1
     Private Sub pDraw_MouseMove(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles pDraw.MouseMove
         Try
             Dim myRectangle As Rectangle
-            If tmp Then
-                If tmpFst Then
-                    tmpFst = False
+            If blnDrag Then
+                If blnFirstMove Then
+                    blnFirstMove = False
                 Else
                     ' Invalidating the old edges makes pDraw_Paint repaint them from the bitmap,
                     ' which erases the old box. Update paints at once.
@@ -570,9 +570,9 @@ Partial Public Class Form1
                 ' 1500 is the squared drag length, about 39 pixels. A shorter or flat box is red,
                 ' and releasing it does not zoom.
                 If (e.X - px) ^ 2 + (e.Y - py) ^ 2 < 1500 Or e.X = px Or e.Y = py Then
-                    Ptmp.Color = Color.Red
+                    pBox.Color = Color.Red
                 Else
-                    Ptmp.Color = Color.Yellow
+                    pBox.Color = Color.Yellow
                 End If
                 calcDrawBox(myRectangle, px, py, e.X, py)
                 pDraw.Invalidate(myRectangle)
@@ -618,9 +618,9 @@ Partial Public Class Form1
                 pDraw.Update()
                 Dim myNewRectangle As New Rectangle
                 myRectangle = myNewRectangle
-                tmp = False
+                blnDrag = False
             Else
-                tmp = False
+                blnDrag = False
                 calcOldZoom()
                 ' Uses the old x0 and zoom, so this must run before calcZOOM; the top pixel row
                 ' becomes ymax. With zoomx 20 and x0 100, pixel 150 gives 2.5.
@@ -702,7 +702,7 @@ Partial Public Class Form1
 
     Private Sub MenuItem3_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MenuItem3.Click
         MenuItem3.Checked = Not MenuItem3.Checked
-        blnNigzeret = Not blnNigzeret
+        blnDerivative = Not blnDerivative
         calcZOOM()
         If blnGraph Then calcGraph()
     End Sub

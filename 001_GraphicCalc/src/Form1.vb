@@ -29,14 +29,14 @@ Partial Public Class Form1
 	Dim px, py As Short ' Coordinats where mouse was pressed
 	Dim zoomx, zoomy As Single ' Zoom x and y
 	Dim cvrtDEGREE As Double '  Convert to degree
-	Dim blnNigzeret As Boolean
+	Dim blnDerivative As Boolean
 	Dim blnIntegral As Boolean
 	Dim blnAutoZoom As Boolean
 	Dim txtIndex As Short
 	Dim fncI As Short
-	Dim tmp, tmpFst As Boolean
+	Dim blnDrag, blnFirstMove As Boolean
 	Dim Rect As New Rectangle
-	Dim Ptmp As New Pen(Color.Yellow)
+	Dim pBox As New Pen(Color.Yellow)
 
 	Public Shared Sub Main()
 		Application.Run(New Form1())
