@@ -516,8 +516,7 @@ Partial Public Class Form1
 
     Private Sub pDraw_MouseDown(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles pDraw.MouseDown
         If Not blnGraph Then Exit Sub
-        Dim n As Short = 2
-        Dim Cx, y As Double
+        Dim y As Double
         lblX.Text = "x: " & Math.Round((e.X - x0) / zoomx, 3)
         lblY.Text = "y: " & Math.Round((-e.Y + y0) / zoomy, 3)
         Try
@@ -587,9 +586,6 @@ Partial Public Class Form1
                 lastY1 = Rect.Y
                 lastX2 = Rect.X + Rect.Width
                 lastY2 = Rect.Y + Rect.Height
-                Dim myNewRectangle As New Rectangle
-
-                myRectangle = myNewRectangle
             End If
         Catch
         End Try
@@ -616,8 +612,6 @@ Partial Public Class Form1
                 calcDrawBox(myRectangle, lastX2, lastY2, lastX1, lastY2)
                 pDraw.Invalidate(myRectangle)
                 pDraw.Update()
-                Dim myNewRectangle As New Rectangle
-                myRectangle = myNewRectangle
                 blnDrag = False
             Else
                 blnDrag = False

@@ -52,9 +52,7 @@ Partial Public Class Form1
 		' copies it to the panel.
 		bitmap = New Bitmap(pDraw.Size.Width, pDraw.Size.Height)
 		g = Graphics.FromImage(bitmap)
-		Dim Color As New Color
-		Color = Me.BackColor
-		g.FillRectangle(New SolidBrush(Color), 0, 0, Me.Size.Width, Me.Size.Height)
+		g.FillRectangle(New SolidBrush(Me.BackColor), 0, 0, Me.Size.Width, Me.Size.Height)
 
 	End Sub
 
