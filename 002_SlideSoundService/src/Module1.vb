@@ -87,12 +87,11 @@ Module Module1
         ' running.
         If Not appPath = "" Then
             Try
-                Dim m_startInfo As New System.Diagnostics.ProcessStartInfo
-                m_startInfo.FileName = appPath
-                m_startInfo.UseShellExecute = True
+                Dim startInfo As New System.Diagnostics.ProcessStartInfo
+                startInfo.FileName = appPath
+                startInfo.UseShellExecute = True
 
-                Dim m_process As System.Diagnostics.Process
-                m_process = System.Diagnostics.Process.Start(m_startInfo)
+                System.Diagnostics.Process.Start(startInfo)
             Catch
                 MsgBox("SlideSound couldn't run your application.")
             End Try
@@ -130,7 +129,7 @@ Public Class Sound
     Public Sub Play()
         ' Without SND_ASYNC the sound plays synchronously, so the polling loop waits until it ends
         ' before launching the app.
-        WCE_PlaySound(m_fileName, IntPtr.Zero, Fix(Flags.SND_FILENAME))
+        WCE_PlaySound(m_fileName, IntPtr.Zero, Flags.SND_FILENAME)
     End Sub
 
 End Class
