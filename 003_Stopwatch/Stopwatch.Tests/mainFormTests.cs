@@ -79,7 +79,7 @@ namespace Stopwatch.Tests
 			Set("isReset", false);
 			Set("CheckPoint", Environment.TickCount);
 			Set("CheckPoint2", DateTime.Now.Ticks);
-			Set("tempInter", milliseconds);
+			Set("bankedTime", milliseconds);
 			Call("stopwatchTimer_Tick");
 			int off = sign * (int.Parse(Get<Label>("lblMillisec").Text) - shownMilliseconds);
 			Assert.InRange(off, 0, 99);
@@ -107,7 +107,7 @@ namespace Stopwatch.Tests
 			Call("stopwatchTimer_Tick");
 			Assert.StartsWith("00:01:06.", Display());
 			Assert.InRange(int.Parse(Get<Label>("lblMillisec").Text), 150, 900);
-			Assert.EndsWith(Get<Label>("lblMillisec").Text, Get<string>("tempStr"));
+			Assert.EndsWith(Get<Label>("lblMillisec").Text, Get<string>("timeText"));
 		}
 
 		[Fact]
@@ -121,7 +121,7 @@ namespace Stopwatch.Tests
 			Click("btnReset");
 			Assert.Equal("00:00:07.000", Display());
 			Assert.Empty(Get<ListBox>("lbLapTimes").Items);
-			Assert.Equal(0.0, Get<double>("tempInter"));
+			Assert.Equal(0.0, Get<double>("bankedTime"));
 		}
 
 		[Fact]
@@ -173,7 +173,7 @@ namespace Stopwatch.Tests
 			Click("btnLap");
 			ListBox laps = Get<ListBox>("lbLapTimes");
 			Assert.Equal(2, laps.Items.Count);
-			Assert.Equal(Get<string>("tempStr"), laps.Items[0]);
+			Assert.Equal(Get<string>("timeText"), laps.Items[0]);
 			Get<MenuItem>("miClearLapTimes").PerformClick();
 			Assert.Empty(laps.Items);
 		}

@@ -56,8 +56,8 @@ namespace Stopwatch
 		private int	CheckPoint;
 		private long CheckPoint2;
 		private int TickPoint2;
-		private double tempInter;
-		private string tempStr;
+		private double bankedTime;
+		private string timeText;
      	private int iHour, iMinutes, iSeconds;
 		int alarmCount;
 
@@ -526,42 +526,42 @@ namespace Stopwatch
 		/// </summary>
 		private void SetLEDDisplay(int h, int m, int s)
 		{
-			char[] ch1 = h.ToString().ToCharArray(); 
-			char[] cm2 = m.ToString().ToCharArray(); 
-			char[] cs2 = s.ToString().ToCharArray(); 
+			char[] hDigits = h.ToString().ToCharArray(); 
+			char[] mDigits = m.ToString().ToCharArray(); 
+			char[] sDigits = s.ToString().ToCharArray(); 
 
 			if ( h != iHour ) {
 				if (pbxLED1.Image != null) { pbxLED1.Image.Dispose(); pbxLED2.Image.Dispose(); }
-				if (ch1.Length > 1) {
-					pbxLED1.Image = new Bitmap(System.Reflection.Assembly.GetExecutingAssembly().GetManifestResourceStream(imgPath + ch1[0] + ".bmp"));
-					pbxLED2.Image = new Bitmap(System.Reflection.Assembly.GetExecutingAssembly().GetManifestResourceStream(imgPath + ch1[1] + ".bmp"));					
+				if (hDigits.Length > 1) {
+					pbxLED1.Image = new Bitmap(System.Reflection.Assembly.GetExecutingAssembly().GetManifestResourceStream(imgPath + hDigits[0] + ".bmp"));
+					pbxLED2.Image = new Bitmap(System.Reflection.Assembly.GetExecutingAssembly().GetManifestResourceStream(imgPath + hDigits[1] + ".bmp"));					
 				} else {
 					pbxLED1.Image = new Bitmap(System.Reflection.Assembly.GetExecutingAssembly().GetManifestResourceStream(imgPath + "0.bmp"));
-					pbxLED2.Image = new Bitmap(System.Reflection.Assembly.GetExecutingAssembly().GetManifestResourceStream(imgPath + ch1[0] + ".bmp"));
+					pbxLED2.Image = new Bitmap(System.Reflection.Assembly.GetExecutingAssembly().GetManifestResourceStream(imgPath + hDigits[0] + ".bmp"));
 				}
 				iHour = h;
 			}
 
 			if ( m != iMinutes ) {
 				if (pbxLED3.Image != null) { pbxLED3.Image.Dispose(); pbxLED4.Image.Dispose(); }
-				if (cm2.Length > 1) {
-					pbxLED3.Image = new Bitmap(System.Reflection.Assembly.GetExecutingAssembly().GetManifestResourceStream(imgPath + cm2[0] + ".bmp"));
-					pbxLED4.Image = new Bitmap(System.Reflection.Assembly.GetExecutingAssembly().GetManifestResourceStream(imgPath + cm2[1] + ".bmp"));
+				if (mDigits.Length > 1) {
+					pbxLED3.Image = new Bitmap(System.Reflection.Assembly.GetExecutingAssembly().GetManifestResourceStream(imgPath + mDigits[0] + ".bmp"));
+					pbxLED4.Image = new Bitmap(System.Reflection.Assembly.GetExecutingAssembly().GetManifestResourceStream(imgPath + mDigits[1] + ".bmp"));
 				} else {
 					pbxLED3.Image = new Bitmap(System.Reflection.Assembly.GetExecutingAssembly().GetManifestResourceStream(imgPath + "0.bmp"));
-					pbxLED4.Image = new Bitmap(System.Reflection.Assembly.GetExecutingAssembly().GetManifestResourceStream(imgPath + cm2[0] + ".bmp"));
+					pbxLED4.Image = new Bitmap(System.Reflection.Assembly.GetExecutingAssembly().GetManifestResourceStream(imgPath + mDigits[0] + ".bmp"));
 				}
 				iMinutes = m;
 			}
 
 			if ( s != iSeconds ) {
 				if (pbxLED5.Image != null) { pbxLED5.Image.Dispose(); pbxLED6.Image.Dispose(); }
-				if (cs2.Length > 1) {
-					pbxLED5.Image = new Bitmap(System.Reflection.Assembly.GetExecutingAssembly().GetManifestResourceStream(imgPath + cs2[0] + ".bmp"));
-					pbxLED6.Image = new Bitmap(System.Reflection.Assembly.GetExecutingAssembly().GetManifestResourceStream(imgPath + cs2[1] + ".bmp"));
+				if (sDigits.Length > 1) {
+					pbxLED5.Image = new Bitmap(System.Reflection.Assembly.GetExecutingAssembly().GetManifestResourceStream(imgPath + sDigits[0] + ".bmp"));
+					pbxLED6.Image = new Bitmap(System.Reflection.Assembly.GetExecutingAssembly().GetManifestResourceStream(imgPath + sDigits[1] + ".bmp"));
 				} else {
 					pbxLED5.Image = new Bitmap(System.Reflection.Assembly.GetExecutingAssembly().GetManifestResourceStream(imgPath + "0.bmp"));
-					pbxLED6.Image = new Bitmap(System.Reflection.Assembly.GetExecutingAssembly().GetManifestResourceStream(imgPath + cs2[0] + ".bmp"));
+					pbxLED6.Image = new Bitmap(System.Reflection.Assembly.GetExecutingAssembly().GetManifestResourceStream(imgPath + sDigits[0] + ".bmp"));
 				}
 				iSeconds = s;
 			}
@@ -589,14 +589,14 @@ namespace Stopwatch
 
 				TimeSpan _spanCurrent = TimeSpan.FromTicks(ticksNow - CheckPoint2);									
 					if (_spanCurrent.TotalSeconds > 1) {
-					tempInter += TimeSpan.FromTicks(ticksNow - CheckPoint2).TotalMilliseconds - (TimeNow - TickPoint2);
+					bankedTime += TimeSpan.FromTicks(ticksNow - CheckPoint2).TotalMilliseconds - (TimeNow - TickPoint2);
 				}
 				CheckPoint2 = ticksNow;
 				TickPoint2 = TimeNow;
 				
 				// Elapsed run time is the ticks since the last Start plus the total kept from
-				// earlier runs in tempInter.
-				currentTime = TimeNow - CheckPoint + tempInter;
+				// earlier runs in bankedTime.
+				currentTime = TimeNow - CheckPoint + bankedTime;
 			}			
 
 			if (cbCountDown.Checked) {
@@ -616,7 +616,7 @@ namespace Stopwatch
 					this.btnLap.Enabled = false;
 					this.miCustomStyle.Enabled = this.miExit.Enabled = this.miStandardStyle.Enabled = this.miPlainStyle.Enabled = true;
 					
-					tempInter = 0;
+					bankedTime = 0;
 					CheckPoint = 0;
 					// stop, reset and play the sound
 					if (oAppSR.alarmMode.Equals("On")) {
@@ -638,7 +638,7 @@ namespace Stopwatch
 				s = -span.Seconds;
 
 				milliSec =  String.Format("{0:000}", -span.Milliseconds);
-				tempStr = String.Format("{0:00}:{1:00}:{2:00}.{3:000}",
+				timeText = String.Format("{0:00}:{1:00}:{2:00}.{3:000}",
 					-span.Hours,
 					-span.Minutes,
 					-span.Seconds,
@@ -652,7 +652,7 @@ namespace Stopwatch
 				s = span.Seconds;
 
 				milliSec =  String.Format("{0:000}", span.Milliseconds);
-				tempStr = String.Format("{0:00}:{1:00}:{2:00}.{3:000}",
+				timeText = String.Format("{0:00}:{1:00}:{2:00}.{3:000}",
 					span.Hours,
 					span.Minutes,
 					span.Seconds,
@@ -698,9 +698,9 @@ namespace Stopwatch
 			
 				this.miCustomStyle.Enabled = this.miExit.Enabled = this.miStandardStyle.Enabled = this.miPlainStyle.Enabled = true;
 				// This banks the time of the run that just ended, so a later Start continues from
-				// here. Example: a 5000 ms run added to 2000 ms already banked leaves tempInter at
+				// here. Example: a 5000 ms run added to 2000 ms already banked leaves bankedTime at
 				// 7000.
-				tempInter = System.Environment.TickCount - CheckPoint + tempInter;
+				bankedTime = System.Environment.TickCount - CheckPoint + bankedTime;
 			}
 			
 			this.stopwatchTimer.Enabled = !(this.stopwatchTimer.Enabled);
@@ -716,7 +716,7 @@ namespace Stopwatch
 			// With isReset set, updateStopWatch uses zero elapsed time. The display then shows the
 			// preset, both counting up and counting down.
 			this.isReset = true;
-			this.tempInter = 0;
+			this.bankedTime = 0;
 			this.CheckPoint = 0;
 			this.updateStopWatch();
 			this.lbLapTimes.Items.Clear();
@@ -807,7 +807,7 @@ namespace Stopwatch
 		{
 			// The newest lap goes to the top. It records the text from the most recent timer tick,
 			// not the exact moment of the press.
-			this.lbLapTimes.Items.Insert(0, this.tempStr);
+			this.lbLapTimes.Items.Insert(0, this.timeText);
 		}
 
 		private void miClearLapTimes_Click(object sender, System.EventArgs e)
