@@ -62,14 +62,14 @@ public class AppSettingsReader    {
             doc.Load(file);
 
             //Extract the settings
-            _skinType = doc.GetElementsByTagName("skinType")[0].InnerText.ToString();
+            _skinType = doc.GetElementsByTagName("skinType")[0].InnerText;
             // Each element must exist. A missing tag makes the [0] lookup yield null, so reading
             // InnerText throws and the remaining settings stay unchanged, while those read before
             // it are already assigned.
-            _alarmFile = doc.GetElementsByTagName("alarmFile")[0].InnerText.ToString();
-            _alarmMode = doc.GetElementsByTagName("alarmMode")[0].InnerText.ToString();
-            _alarmCount = doc.GetElementsByTagName("alarmCount")[0].InnerText.ToString();
-            _alarmInterval = doc.GetElementsByTagName("alarmInterval")[0].InnerText.ToString();
+            _alarmFile = doc.GetElementsByTagName("alarmFile")[0].InnerText;
+            _alarmMode = doc.GetElementsByTagName("alarmMode")[0].InnerText;
+            _alarmCount = doc.GetElementsByTagName("alarmCount")[0].InnerText;
+            _alarmInterval = doc.GetElementsByTagName("alarmInterval")[0].InnerText;
         }
         catch(Exception e)
         {

@@ -584,8 +584,7 @@ namespace Stopwatch
 				// is more than 1 second: the wall-clock time that
 				// the tick counter missed, as when the device sleeps.
 				
-    			DateTime _now = DateTime.Now;
-    			long ticksNow = _now.Ticks;
+    			long ticksNow = DateTime.Now.Ticks;
 
 				TimeSpan _spanCurrent = TimeSpan.FromTicks(ticksNow - CheckPoint2);									
 					if (_spanCurrent.TotalSeconds > 1) {
@@ -670,8 +669,7 @@ namespace Stopwatch
 			// start menu has been pushed
 			if (!this.stopwatchTimer.Enabled) { 
 		
-				DateTime _now = DateTime.Now;
-				CheckPoint2 = _now.Ticks;
+				CheckPoint2 = DateTime.Now.Ticks;
 				
 				// Restarting the count lets alarmTimer_Tick play the alarm again if this run ends
 				// a countdown.
@@ -829,9 +827,9 @@ namespace Stopwatch
 
 		protected void notifyUser()
 		{
-			// SND_SYNC makes the call wait until the sound has finished, so the UI thread is
-			// blocked while it plays.
-			PlaySound(oAppSR.alarmFile, IntPtr.Zero, 0x00020001); // SND_FILENAME | SND_SYNC
+			// SND_ASYNC makes the call return at once, so the UI thread is not blocked while the
+			// sound plays.
+			PlaySound(oAppSR.alarmFile, IntPtr.Zero, 0x00020001); // SND_FILENAME | SND_ASYNC
 		}
 		
 		private void alarmTimer_Tick(object sender, System.EventArgs e)
