@@ -588,7 +588,7 @@ namespace Stopwatch
 
 				TimeSpan _spanCurrent = TimeSpan.FromTicks(ticksNow - CheckPoint2);									
 					if (_spanCurrent.TotalSeconds > 1) {
-					bankedTime += TimeSpan.FromTicks(ticksNow - CheckPoint2).TotalMilliseconds - (TimeNow - TickPoint2);
+					bankedTime += _spanCurrent.TotalMilliseconds - (TimeNow - TickPoint2);
 				}
 				CheckPoint2 = ticksNow;
 				TickPoint2 = TimeNow;
